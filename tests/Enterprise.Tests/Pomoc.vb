@@ -1,0 +1,82 @@
+Imports System.Data.SQLite
+Imports System.IO
+Imports Xunit
+
+' The parts share process-wide state (the option globals, the stand-ins' calendars, the data folder
+' under CommonApplicationData), so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Module Pomoc
+
+    ''' <summary>
+    ''' Runs radnja; each modal window it opens (a message box or a dialog) is handed to naDijalogu,
+    ''' which must close it.
+    ''' </summary>
+    Public Sub Dijalog(ByVal radnja As Action, ByVal naDijalogu As Action(Of Form))
+        Dim obradjeni As New List(Of Form)
+        Using sat As New Windows.Forms.Timer With {.Interval = 300}
+            AddHandler sat.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                         If f.Modal AndAlso f.Visible AndAlso Not obradjeni.Contains(f) Then
+                                             obradjeni.Add(f)
+                                             naDijalogu(f)
+                                         End If
+                                     Next
+                                 End Sub
+            sat.Start()
+            radnja()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Runs radnja, answers every message box with odgovor and gives back their texts.
+    ''' </summary>
+    Public Function Poruke(ByVal odgovor As DialogResult, ByVal radnja As Action) As List(Of String)
+        Dim tekstovi As New List(Of String)
+        Dijalog(radnja, Sub(f)
+                            tekstovi.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                            f.DialogResult = odgovor
+                        End Sub)
+        Return tekstovi
+    End Function
+
+    Public Sub Cekaj(ByVal sekunde As Double)
+        Dim kraj As Date = Now.AddSeconds(sekunde)
+        While Now < kraj
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    Public Function NovaMapa() As String
+        Dim mapa As String = Path.Combine(Path.GetTempPath(), "enterprise_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(mapa)
+        Return mapa
+    End Function
+
+    ''' <summary>
+    ''' Runs SQL (a schema file's text or statements) against the SQLite file baza.
+    ''' </summary>
+    Public Sub Sql(ByVal baza As String, ByVal naredbe As String)
+        Using cn As New SQLiteConnection("Data Source=" & baza)
+            cn.Open()
+            Using cmd As New SQLiteCommand(naredbe, cn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Public Function Vrijednost(ByVal baza As String, ByVal upit As String) As Object
+        Using cn As New SQLiteConnection("Data Source=" & baza)
+            cn.Open()
+            Using cmd As New SQLiteCommand(upit, cn)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    Public Function Shema(ByVal ime As String) As String
+        Return File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ime))
+    End Function
+
+End Module
