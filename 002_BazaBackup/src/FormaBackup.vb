@@ -313,8 +313,9 @@ Public Class FormaBackup
 			Directory.CreateDirectory(strIntCache & "\DRABERAURIRANJE\BACKUP_SVE")
 
 			Try
+				' Mode 3 writes a .zip target as the zip itself, so it is taken as it is.
 				If strNastavak(strNastavak.Length - 1).ToUpper = "ZIP" Then
-					DecompressFile(strFileIN, strIntCache & "\DRABERAURIRANJE\BACKUP_SVE\Restore.zip")
+					File.Copy(strFileIN, strIntCache & "\DRABERAURIRANJE\BACKUP_SVE\Restore.zip")
 				Else
 					Kompresor.DecompressFileLZMA(strFileIN, strIntCache & "\DRABERAURIRANJE\BACKUP_SVE\Restore.zip")
 				End If
@@ -676,12 +677,13 @@ Public Class FormaBackup
 	''' </summary>
 	Private Function RestoreFileGreska(ByVal strFilePath As String, ByVal m_str_file_aut As String) As Boolean
 
-		Using connection As New SQLiteConnection("Data Source=" & m_str_file_aut & ";Version=3;New=False;Compress=True;")
+		' Native SQLite takes paths as they are, so backslashes become slashes as in the other parts.
+		Using connection As New SQLiteConnection(("Data Source=" & m_str_file_aut & ";Version=3;New=False;Compress=True;").Replace("\", "/"))
 			Dim trans As SQLiteTransaction = Nothing
 			Try
 				connection.Open()
 				Dim pomCommand As New SQLiteCommand("ATTACH DATABASE @putanja AS BB", connection)
-				pomCommand.Parameters.AddWithValue("@putanja", strFilePath)
+				pomCommand.Parameters.AddWithValue("@putanja", strFilePath.Replace("\", "/"))
 				pomCommand.ExecuteNonQuery()
 				pomCommand.Parameters.Clear()
 
