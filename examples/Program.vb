@@ -4,8 +4,10 @@ Module Program
         Select Case If(args.Length > 0, args(0).ToLower, String.Empty)
             Case "outlook"
                 OutlookPrimjer.Pokreni()
+            Case "tipovi"
+                TipoviPrimjer.Pokreni()
             Case Else
-                Console.WriteLine("Examples.exe outlook")
+                Console.WriteLine("Examples.exe outlook|tipovi")
         End Select
     End Sub
 

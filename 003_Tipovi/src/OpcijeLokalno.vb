@@ -660,7 +660,7 @@ Public Class OpcijeLokalno
                         Case "System.String"
                             If proper.Name = "eRacuniPass" Then
                                 If bOpcijeTvrtka.eRacuniPass.Length > 0 Then
-                                    Dim venc As New Encoder("<ERACUNI_ENCODER_KEY>")
+                                    Dim venc As New Encoder("ENCODER_KEY_PLACEHOLDER")
                                     xmlAttrb.Value = venc.EnigmaEncrypt(bOpcijeTvrtka.eRacuniPass)
                                     venc = Nothing
                                 End If

@@ -1,0 +1,2 @@
+CREATE TABLE OpcijeLokalno (ID INTEGER PRIMARY KEY, Opcije TEXT);
+CREATE TABLE Opcije (IDTvrtka INTEGER, OpcijeString TEXT);
