@@ -118,6 +118,8 @@ Public Class Form1
         AddHandler BindPartneri.CurrentChanged, AddressOf BindPartneri_CurrentChanged
 
         ' inicijalizacija, prvi zapisa u tablici partneri postaje trenutni i gornja tablica se filtrira
+        ' (Mono's grid does not make a row current by itself when the rows come after binding)
+        If gridPartneri.CurrentRow Is Nothing AndAlso gridPartneri.Rows.Count > 0 Then gridPartneri.CurrentCell = gridPartneri.Rows(0).Cells(1)
         BindPartneri_CurrentChanged(New Object, New EventArgs)
 
     End Sub
@@ -143,11 +145,12 @@ Public Class Form1
             Application.DoEvents() ' Ovo je potrebno napraviti prije poziva Invoke
 
             Try
-                ' SelectedRows(0) throws when no partner is selected, for example when the list is
+                ' CurrentRow is Nothing when no partner is current, for example when the list is
                 ' empty. The catch then filters on -1, the same value used as the Partner default.
-                If Not gridPartneri.SelectedRows(0).IsNewRow Then
+                ' (Under Mono the selection follows only after this event, so CurrentRow is read.)
+                If Not gridPartneri.CurrentRow.IsNewRow Then
                     ' u binding obavljamo filtriranje po polju ID
-                    BindAuti.Filter = "Partner = " & gridPartneri.SelectedRows(0).Cells(0).Value.ToString
+                    BindAuti.Filter = "Partner = " & gridPartneri.CurrentRow.Cells(0).Value.ToString
                 End If
             Catch ex As Exception
                 ' u binding obavljamo filtriranje po polju ID
@@ -163,7 +166,7 @@ Public Class Form1
     Private Function DodajAuto(redak As DataRow) As Boolean
 
         ' Dodajem vozilo u tablicu Auti.db
-        Using cn As New SQLiteConnection("Data Source=" & String.Concat(m_PutDoBaze & "\Auti.db;Version=3;New=False;Compress=True;"))
+        Using cn As New SQLiteConnection("Data Source=" & String.Concat(m_PutDoBaze & "\Auti.db;Version=3;New=False;Compress=True;").Replace("\", "/"))
             Try
                 cn.Open()
 
@@ -204,7 +207,7 @@ Public Class Form1
     Private Function UrediAuto(redak As DataRow) As Boolean
 
         ' Editiramo vozilo u tablici Auti.db
-        Using cn As New SQLiteConnection("Data Source=" & String.Concat(m_PutDoBaze & "\Auti.db;Version=3;New=False;Compress=True;"))
+        Using cn As New SQLiteConnection("Data Source=" & String.Concat(m_PutDoBaze & "\Auti.db;Version=3;New=False;Compress=True;").Replace("\", "/"))
             Try
                 cn.Open()
 
@@ -244,7 +247,7 @@ Public Class Form1
     Private Function BrisiAuto(redak As DataRow) As Boolean
 
         ' Brisem vozilo u tablice Auti.db
-        Using cn As New SQLiteConnection("Data Source=" & String.Concat(m_PutDoBaze & "\Auti.db;Version=3;New=False;Compress=True;"))
+        Using cn As New SQLiteConnection("Data Source=" & String.Concat(m_PutDoBaze & "\Auti.db;Version=3;New=False;Compress=True;").Replace("\", "/"))
             Try
                 cn.Open()
 

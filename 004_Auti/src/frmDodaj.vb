@@ -119,6 +119,7 @@ Public Class frmDodaj
     Private Sub btnDodaj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDodaj.Click
         ' Redak must be set before this click. For a new vehicle it must be a row made from
         ' TablaAuti and not yet added to it, or Rows.Add throws.
+        If Not Provjera() Then Exit Sub
         mRedak.BeginEdit()
         mRedak("Naziv") = txNaziv.Text
         mRedak("Marka") = txMarka.Text

@@ -153,14 +153,10 @@ Public Class BazaBackupTests
 
     <Fact>
     Public Sub BezArgumenata_SpremaZadanuMapuNaRadnuPovrsinu()
-        Dim zadana As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Drabera d.o.o.", "DrabeRauriranje")
-        Dim sklonjena As String = zadana & "_" & Guid.NewGuid().ToString("N")
         Dim home As String = Path.Combine(_Mapa, "home")
         Dim povrsina As String = Path.Combine(home, "Desktop")
         Directory.CreateDirectory(povrsina)
-        Dim postojala As Boolean = Directory.Exists(zadana)
-        If postojala Then Directory.Move(zadana, sklonjena)
-        Try
+        Using zadana As New ZadanaMapa()
             ' Without the data folder no work starts, so the window stays open.
             Using p As Process = Pokreni("", home)
                 Assert.False(p.WaitForExit(7000))
@@ -168,16 +164,13 @@ Public Class BazaBackupTests
             End Using
             Assert.Empty(Directory.GetFiles(povrsina))
 
-            NapraviPodatke(zadana)
+            NapraviPodatke(zadana.Put)
             Izvrsi("", home)
             Dim arhiva As String = Directory.GetFiles(povrsina, "DrabeRauriranje_*.7z").Single()
             Dim vraceno As String = Path.Combine(_Mapa, "vraceno")
             Izvrsi("2*" & arhiva & "*" & Path.Combine(_Mapa, "x") & "*0*0*" & _Updater & "*" & vraceno)
-            Assert.Equal(Sadrzaj(zadana), Sadrzaj(vraceno))
-        Finally
-            If Directory.Exists(zadana) Then Directory.Delete(zadana, True)
-            If postojala Then Directory.Move(sklonjena, zadana)
-        End Try
+            Assert.Equal(Sadrzaj(zadana.Put), Sadrzaj(vraceno))
+        End Using
     End Sub
 
 End Class

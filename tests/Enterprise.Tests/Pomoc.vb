@@ -10,22 +10,29 @@ Module Pomoc
 
     ''' <summary>
     ''' Runs radnja; each modal window it opens (a message box or a dialog) is handed to naDijalogu,
-    ''' which must close it.
+    ''' which must close it. A window naDijalogu fails on is closed and the failure is thrown after.
     ''' </summary>
     Public Sub Dijalog(ByVal radnja As Action, ByVal naDijalogu As Action(Of Form))
         Dim obradjeni As New List(Of Form)
+        Dim greska As Exception = Nothing
         Using sat As New Windows.Forms.Timer With {.Interval = 300}
             AddHandler sat.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                          If f.Modal AndAlso f.Visible AndAlso Not obradjeni.Contains(f) Then
                                              obradjeni.Add(f)
-                                             naDijalogu(f)
+                                             Try
+                                                 naDijalogu(f)
+                                             Catch ex As Exception
+                                                 If greska Is Nothing Then greska = ex
+                                                 f.Close()
+                                             End Try
                                          End If
                                      Next
                                  End Sub
             sat.Start()
             radnja()
         End Using
+        If greska IsNot Nothing Then Throw New InvalidOperationException("A window could not be handled", greska)
     End Sub
 
     ''' <summary>
@@ -80,3 +87,24 @@ Module Pomoc
     End Function
 
 End Module
+
+''' <summary>
+''' The program's data folder under CommonApplicationData (/usr/share under Mono), empty for a test;
+''' a folder that was there is put back on Dispose.
+''' </summary>
+Public Class ZadanaMapa
+    Implements IDisposable
+
+    Public ReadOnly Put As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Drabera d.o.o.", "DrabeRauriranje")
+    Private ReadOnly _Sklonjena As String = Put & "_" & Guid.NewGuid().ToString("N")
+
+    Public Sub New()
+        If Directory.Exists(Put) Then Directory.Move(Put, _Sklonjena)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(Put) Then Directory.Delete(Put, True)
+        If Directory.Exists(_Sklonjena) Then Directory.Move(_Sklonjena, Put)
+    End Sub
+
+End Class
