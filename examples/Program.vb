@@ -6,8 +6,10 @@ Module Program
                 OutlookPrimjer.Pokreni()
             Case "tipovi"
                 TipoviPrimjer.Pokreni()
+            Case "gugl"
+                GuglPrimjer.Pokreni()
             Case Else
-                Console.WriteLine("Examples.exe outlook|tipovi")
+                Console.WriteLine("Examples.exe outlook|tipovi|gugl")
         End Select
     End Sub
 
