@@ -102,11 +102,7 @@ Public Class GuglTests
     <Fact>
     Public Sub Dispose_OslobadjaObjeTablice()
         Dim veza As New GoogleConnector(_Korisnik, "lozinka", #1/1/2026#, #12/31/2026#)
-        Dim oslobodjene As New List(Of String)
-        AddHandler veza.Planer.Disposed, Sub() oslobodjene.Add("Planer")
-        AddHandler veza.Kontakti.Disposed, Sub() oslobodjene.Add("Kontakti")
-        veza.Dispose()
-        Assert.Equal({"Planer", "Kontakti"}, oslobodjene)
+        Assert.Equal({"Planer", "Kontakti"}, Oslobodjene(veza, veza.Planer, veza.Kontakti))
     End Sub
 
 End Class

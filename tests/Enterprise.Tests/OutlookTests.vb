@@ -82,11 +82,7 @@ Public Class OutlookTests
     <Fact>
     Public Sub Dispose_OslobadjaObjeTablice()
         Dim veza As New OutlookConnector()
-        Dim oslobodjene As New List(Of String)
-        AddHandler veza.Planer.Disposed, Sub() oslobodjene.Add("Planer")
-        AddHandler veza.Kontakti.Disposed, Sub() oslobodjene.Add("Kontakti")
-        veza.Dispose()
-        Assert.Equal({"Planer", "Kontakti"}, oslobodjene)
+        Assert.Equal({"Planer", "Kontakti"}, Oslobodjene(veza, veza.Planer, veza.Kontakti))
     End Sub
 
 End Class

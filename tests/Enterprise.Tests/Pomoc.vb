@@ -47,6 +47,18 @@ Module Pomoc
         Return tekstovi
     End Function
 
+    ''' <summary>
+    ''' Disposes veza and gives back the names of the tables disposed with it.
+    ''' </summary>
+    Public Function Oslobodjene(ByVal veza As IDisposable, ParamArray ByVal tablice As DataTable()) As List(Of String)
+        Dim imena As New List(Of String)
+        For Each tablica As DataTable In tablice
+            AddHandler tablica.Disposed, Sub(izvor, e) imena.Add(DirectCast(izvor, DataTable).TableName)
+        Next
+        veza.Dispose()
+        Return imena
+    End Function
+
     Public Sub Cekaj(ByVal sekunde As Double)
         Dim kraj As Date = Now.AddSeconds(sekunde)
         While Now < kraj
