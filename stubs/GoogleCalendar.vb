@@ -70,11 +70,12 @@ Namespace Google.GData.Calendar
 
     Public Class EventQuery
 
+        Private ReadOnly _Uri As String
+
         Public Sub New(ByVal baseUri As String)
-            Uri = baseUri
+            _Uri = baseUri
         End Sub
 
-        Public Property Uri As String
         Public Property StartDate As DateTime
         Public Property EndDate As DateTime
 
@@ -107,13 +108,14 @@ Namespace Google.GData.Calendar
 
     Public Class EventEntry
 
+        Private ReadOnly _Sadrzaj As String
+
         Public Sub New(ByVal title As String, ByVal content As String)
             Me.Title.Text = title
-            Me.Content.Text = content
+            _Sadrzaj = content
         End Sub
 
         Public ReadOnly Property Title As New AtomTextConstruct
-        Public ReadOnly Property Content As New AtomTextConstruct
         Public ReadOnly Property Times As New List(Of [When])
         Public ReadOnly Property Status As New EventStatus
         Public Property EventId As String

@@ -1,12 +1,10 @@
+' Stand-in for ZipStorer, the small outside zip library that FormaBackup uses and that no registry
+' serves here. It holds only the members FormaBackup calls and writes and reads real zip files:
+' stored and deflated entries, each with its own comment, listed in the order they were added.
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Text
 
-''' <summary>
-''' Stand-in for ZipStorer, the small outside zip library that FormaBackup uses and that no registry
-''' serves here. It holds only the members FormaBackup calls and writes and reads real zip files:
-''' stored and deflated entries, each with its own comment, listed in the order they were added.
-''' </summary>
 Public Class ZipStorer
 
     Public Enum Compression As UShort
@@ -15,13 +13,13 @@ Public Class ZipStorer
     End Enum
 
     Public Class ZipFileEntry
-        Public Method As Compression
         Public FilenameInZip As String
         Public Comment As String
-        Public FileSize As UInteger
-        Public CompressedSize As UInteger
-        Public Crc32 As UInteger
-        Public ModifyTime As Date
+        Friend Method As Compression
+        Friend FileSize As UInteger
+        Friend CompressedSize As UInteger
+        Friend Crc32 As UInteger
+        Friend ModifyTime As Date
         Friend HeaderOffset As UInteger
         Friend Utf8 As Boolean
     End Class

@@ -21,7 +21,7 @@ Public Class AutiTests
         Sql(Path.Combine(_Mapa.Put, "Baza.db"), Shema("Baza.sql") & "INSERT INTO Partneri(ID, Naziv) VALUES (1, 'Zagorka'), (2, 'Auto Kuća'), (3, 'Bravo');")
         _Forma = Global.Auti.My.MyProject.Forms.Form1
         _Forma.Show()
-        Cekaj(1)
+        CekajDok(Function() Not String.IsNullOrEmpty(_Forma.BindAuti.Filter))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -31,6 +31,13 @@ Public Class AutiTests
 
     Private Sub Pozovi(ByVal forma As Form, ByVal handler As String, ByVal e As EventArgs)
         forma.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(forma, {forma, e})
+    End Sub
+
+    ''' <summary>
+    ''' frmDodaj fills its fields after it is shown; the year is set last, from 1950 up.
+    ''' </summary>
+    Private Sub CekajPovezi(ByVal unos As frmDodaj)
+        CekajDok(Function() unos.nmrGodina.Value > unos.nmrGodina.Minimum)
     End Sub
 
     Private Function Vozila() As String()
@@ -54,24 +61,21 @@ Public Class AutiTests
         Assert.Equal({"Golf", "Passat"}, Vozila())
 
         _Forma.gridPartneri.CurrentCell = _Forma.gridPartneri.Rows(2).Cells(1)
-        Cekaj(0.3)
         Assert.Equal({"Clio"}, Vozila())
         _Forma.gridPartneri.CurrentCell = _Forma.gridPartneri.Rows(1).Cells(1)
-        Cekaj(0.3)
         Assert.Empty(Vozila())
     End Sub
 
     <Fact>
     Public Sub NovoVozilo_DodajeSeOdabranomPartneru()
         _Forma.gridPartneri.CurrentCell = _Forma.gridPartneri.Rows(2).Cells(1)
-        Cekaj(0.3)
         Dim prazno As String = Nothing
         Dim godina As Decimal
         Dim datum As Date
         Dijalog(Sub() Pozovi(_Forma, "LinkLabel3_LinkClicked", New LinkLabelLinkClickedEventArgs(Nothing)),
                 Sub(f)
                     Dim unos As frmDodaj = DirectCast(f, frmDodaj)
-                    Cekaj(0.3)
+                    CekajPovezi(unos)
                     prazno = unos.txNaziv.Text & unos.txMarka.Text & unos.txRegistracija.Text
                     godina = unos.nmrGodina.Value
                     datum = unos.dtpDatumReg.Value
@@ -95,7 +99,7 @@ Public Class AutiTests
         Dijalog(Sub() Pozovi(_Forma, "LinkLabel3_LinkClicked", New LinkLabelLinkClickedEventArgs(Nothing)),
                 Sub(f)
                     Dim unos As frmDodaj = DirectCast(f, frmDodaj)
-                    Cekaj(0.3)
+                    CekajPovezi(unos)
                     unos.txMarka.Text = "Fiat"
                     unos.btnDodaj.PerformClick()
                     greska = unos.greskica.GetError(unos.txNaziv) & "|" & unos.greskica.GetError(unos.txMarka)
@@ -114,7 +118,7 @@ Public Class AutiTests
         Dijalog(Sub() Pozovi(_Forma, "LinkLabel2_LinkClicked", New LinkLabelLinkClickedEventArgs(Nothing)),
                 Sub(f)
                     Dim unos As frmDodaj = DirectCast(f, frmDodaj)
-                    Cekaj(0.3)
+                    CekajPovezi(unos)
                     procitano = unos.txNaziv.Text & "/" & unos.txMarka.Text & "/" & unos.nmrGodina.Value & "/" & unos.btnDodaj.Text
                     unos.txNaziv.Text = "Passat Variant"
                     unos.nmrGodina.Value = 2013

@@ -59,9 +59,12 @@ Module Pomoc
         Return imena
     End Function
 
-    Public Sub Cekaj(ByVal sekunde As Double)
-        Dim kraj As Date = Now.AddSeconds(sekunde)
-        While Now < kraj
+    ''' <summary>
+    ''' Handles the window messages until uvjet holds, ten seconds at most.
+    ''' </summary>
+    Public Sub CekajDok(ByVal uvjet As Func(Of Boolean))
+        Dim kraj As Date = Now.AddSeconds(10)
+        While Not uvjet() AndAlso Now < kraj
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         End While
