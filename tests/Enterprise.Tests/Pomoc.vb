@@ -77,12 +77,16 @@ Module Pomoc
     End Function
 
     ''' <summary>
-    ''' Runs SQL (a schema file's text or statements) against the SQLite file baza.
+    ''' Runs SQL (a schema file's text or statements) against the SQLite file baza, with the values
+    ''' as @p0, @p1 and so on.
     ''' </summary>
-    Public Sub Sql(ByVal baza As String, ByVal naredbe As String)
+    Public Sub Sql(ByVal baza As String, ByVal naredbe As String, ParamArray ByVal vrijednosti As Object())
         Using cn As New SQLiteConnection("Data Source=" & baza)
             cn.Open()
             Using cmd As New SQLiteCommand(naredbe, cn)
+                For i As Integer = 0 To vrijednosti.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, vrijednosti(i))
+                Next
                 cmd.ExecuteNonQuery()
             End Using
         End Using

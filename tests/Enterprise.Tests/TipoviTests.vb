@@ -86,7 +86,7 @@ Public Class TipoviTests
     <Fact>
     Public Sub Prijava_AktivniOperaterSaSifromILozinkom()
         Dim lozinka As String = New Encoder("<LOZINKA_ENCODER_KEY>").EnigmaEncrypt("tajna")
-        Sql(Path.Combine(_Podatci, "Baza.db"), "INSERT INTO Operateri(ID, Ime, Sifra, Lozinka, Aktivan) VALUES (7, 'Ana', 'ana', '" & lozinka & "', 1), (8, 'Ivo', 'ivo', '" & lozinka & "', 0)")
+        Sql(Path.Combine(_Podatci, "Baza.db"), "INSERT INTO Operateri(ID, Ime, Sifra, Lozinka, Aktivan) VALUES (7, 'Ana', 'ana', @p0, 1), (8, 'Ivo', 'ivo', @p0, 0)", lozinka)
         Dim opcije As OpcijeLokalno = NoveLokalne()
 
         Assert.True(opcije.ProvijeraUserName("Serviser"))
@@ -156,6 +156,7 @@ Public Class TipoviTests
 
     <Fact>
     Public Sub SVE_SvakiObjektDobivaSvojeOpcije()
+        ' The all-options file reads the three registered objects and gives each its own back.
         Dim lokalno As OpcijeLokalno = NoveLokalne()
         Dim tvrtka As New OpcijeTvrtka()
         Dim operater As New OpcijeOperater()
