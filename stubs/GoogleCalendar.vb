@@ -70,10 +70,8 @@ Namespace Google.GData.Calendar
 
     Public Class EventQuery
 
-        Private ReadOnly _Uri As String
-
+        ' The feed's address is not needed: the stand-in serves one calendar per user.
         Public Sub New(ByVal baseUri As String)
-            _Uri = baseUri
         End Sub
 
         Public Property StartDate As DateTime
@@ -108,11 +106,9 @@ Namespace Google.GData.Calendar
 
     Public Class EventEntry
 
-        Private ReadOnly _Sadrzaj As String
-
+        ' Nothing reads an event's content back, so only the title is kept.
         Public Sub New(ByVal title As String, ByVal content As String)
             Me.Title.Text = title
-            _Sadrzaj = content
         End Sub
 
         Public ReadOnly Property Title As New AtomTextConstruct
