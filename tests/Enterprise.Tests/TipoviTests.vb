@@ -32,6 +32,7 @@ Public Class TipoviTests
         Assert.True(opcije.SpremiSettings())
         opcije.IspisPosSirinaSlova = 32
         opcije.BACK = False
+        opcije.ProvjeraZaNadogranje = 0
         Assert.True(opcije.SpremiSettings())
         ' The first save inserts, the second updates the same row.
         Assert.Equal(1L, Vrijednost(Path.Combine(_Podatci, "Jezici.sqlite"), "SELECT COUNT(*) FROM OpcijeLokalno"))
@@ -40,6 +41,9 @@ Public Class TipoviTests
         Assert.Equal("Blagajna 1", nove.PIme)
         Assert.Equal(32, nove.IspisPosSirinaSlova)
         Assert.False(nove.BACK)
+        ' Loading at a start must not write the half-loaded options back.
+        Assert.Equal(0, nove.ProvjeraZaNadogranje)
+        Assert.Equal(0, NoveLokalne().ProvjeraZaNadogranje)
     End Sub
 
     <Fact>
