@@ -155,6 +155,7 @@ Public Class FormaBackup
 			Dim strFileNameOut As String = dirVrati.Name
 
 			ziparic = ZipStorer.Create(strFileNameIn, "dir")
+			ziparic.EncodeUTF8 = True
 			ZapakirajDirektorij(Dir, strRadniDirektorij & "/" & dirVrati.Name, ziparic, JeZip, False)
 			' Closing writes out the nested zip before it is added to the parent.
 			ziparic.Close()
@@ -208,13 +209,13 @@ Public Class FormaBackup
 			Directory.CreateDirectory(_SeljenjeDirektorij & "\BACKUP_SVE")
 
 			Dim Storer As New ZipStorer
-			Storer.EncodeUTF8 = True
 
 			If _JE_ZIP Then
 				Storer = ZipStorer.Create(strFileOUT, "dir")
 			Else
 				Storer = ZipStorer.Create(_SeljenjeDirektorij & "\BACKUP_SVE\DrabeRauriranje.zip", "dir")
 			End If
+			Storer.EncodeUTF8 = True
 
 			Dim arrDIRSearch() As String = Directory.GetDirectories(_PodatciDirektorij)
 			Dim IDFirmeArici As New ArrayList
@@ -223,6 +224,7 @@ Public Class FormaBackup
 				For d = 0 To arrDIRSearch.Length - 1
 					diVrati = New DirectoryInfo(arrDIRSearch(d))
 					Dim ziparic As ZipStorer = ZipStorer.Create(_SeljenjeDirektorij & "\BACKUP_SVE\" & diVrati.Name & ".zip", "dir")
+					ziparic.EncodeUTF8 = True
 					ZapakirajDirektorij(arrDIRSearch(d), _SeljenjeDirektorij & "\BACKUP_SVE\" & diVrati.Name, ziparic, _JE_ZIP, (diVrati.Name = IDFirme.ToString))
 					ziparic.Close()
 
@@ -321,6 +323,7 @@ Public Class FormaBackup
 				End If
 			Catch ex As Exception
 				MessageBox.Show(ex.Message, "Greška", MessageBoxButtons.OK, MessageBoxIcon.Error)
+				Exit Sub
 			End Try
 
 			Dim strUVRATJepa_ID As String = String.Empty
@@ -349,6 +352,8 @@ Public Class FormaBackup
 								Exit For
 							End If
 						Next
+					Else
+						IsValid = False
 					End If
 				Else
 					IsValid = False
@@ -380,6 +385,8 @@ Public Class FormaBackup
 					Next
 				Else
 					MsgBox("Datoteka nije ispravna!!!" & vbNewLine & "Stari podatci nisu dirani")
+					Storer.Close()
+					Exit Sub
 				End If
 
 				Storer.Close()
@@ -412,6 +419,8 @@ Public Class FormaBackup
 					Catch ex As Exception
 						If ex.Message.Contains(".db") Then
 							RestoreFileGreska(Fil, _PodatciDirektorij & "/" & filVrati.Name)
+						Else
+							Throw
 						End If
 					End Try
 				Next
@@ -504,6 +513,8 @@ Public Class FormaBackup
 			Catch ex As Exception
 				If ex.Message.Contains(".db") Then
 					RestoreFileGreska(Fil, strdirOut & "/" & filKopiraj.Name)
+				Else
+					Throw
 				End If
 			End Try
 		Next
@@ -609,8 +620,8 @@ Public Class FormaBackup
 				End If
 			Catch ex As Exception
 				' Only a failure whose message names Baza.db leads to the rebuild; other
-				' decompression errors are ignored and the updater still runs.
-				If ex.Message.Contains("Baza.db") Then GreskaRestore = True
+				' decompression errors are reported and the updater does not run.
+				If ex.Message.Contains("Baza.db") Then GreskaRestore = True Else Throw
 			End Try
 
 			If GreskaRestore Then
@@ -789,6 +800,7 @@ Public Class FormaBackup
 				Next
 
 				trans.Commit()
+				trans = Nothing
 
 				' SQLite does not allow VACUUM inside a transaction, so it runs after the commit.
 				pomCommand.CommandText = "VACUUM"
@@ -928,6 +940,7 @@ Public Class FormaBackup
 			objFileStreamOut.Write(objBuffer, 0, iTotalNumberOfBytesRead)
 			objFileStreamOut.Flush()
 		Catch ex As Exception
+			Throw
 		Finally
 			If Not objFileStreamIn Is Nothing Then
 				objFileStreamIn.Close()

@@ -103,25 +103,50 @@ Public Class BazaBackupTests
         Assert.Equal({"UPDATE*0*0", "UPDATE*0*1"}, Updater().OrderBy(Function(l) l))
     End Sub
 
-    <Fact>
-    Public Sub NeispravnaArhiva_PodatciOstaju()
-        Dim podatci As String = NapraviPodatke(Path.Combine(_Mapa, "podatci"))
-        Dim prije As String() = Sadrzaj(podatci)
-        ' check.xml names another entry than the one the archive holds.
-        Dim arhiva As String = Path.Combine(_Mapa, "strana.zip")
-        Dim zip As ZipStorer = ZipStorer.Create(arhiva, "dir")
-        zip.AddFile(ZipStorer.Compression.Deflate, Path.Combine(podatci, "postavke.xml"), "postavke.xml", "file")
-        zip.AddStream(ZipStorer.Compression.Store, "check.xml", New MemoryStream(Text.Encoding.UTF32.GetBytes("nesto_drugo.xml")), Now, "provjera")
-        zip.Close()
-
-        Using p As Process = Pokreni("2*" & arhiva & "*" & Path.Combine(_Mapa, "x") & "*0*0*" & _Updater & "*" & podatci)
-            ' The message box carries the program's name as its title; Return closes it.
-            Dim trazi As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name ^BazaBackup$ key Return") With {.UseShellExecute = False})
+    ''' <summary>
+    ''' Runs BazaBackup and closes the message box whose title matches naslov with Return.
+    ''' </summary>
+    Private Sub IzvrsiSPorukom(ByVal argumenti As String, ByVal naslov As String)
+        Using p As Process = Pokreni(argumenti)
+            Dim trazi As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name " & naslov & " key Return") With {.UseShellExecute = False})
             Assert.True(trazi.WaitForExit(30000), "no message box")
             Assert.True(p.WaitForExit(60000))
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' check.xml names another entry than the one the archive holds, or more entries than it holds.
+    ''' </summary>
+    <Theory>
+    <InlineData("nesto_drugo.xml")>
+    <InlineData("drugo.xml|postavke.xml")>
+    Public Sub NeispravnaArhiva_PodatciOstaju(ByVal provjera As String)
+        Dim podatci As String = NapraviPodatke(Path.Combine(_Mapa, "podatci"))
+        Dim prije As String() = Sadrzaj(podatci)
+        Dim arhiva As String = Path.Combine(_Mapa, "strana.zip")
+        Dim zip As ZipStorer = ZipStorer.Create(arhiva, "dir")
+        zip.AddFile(ZipStorer.Compression.Deflate, Path.Combine(podatci, "postavke.xml"), "postavke.xml", "file")
+        zip.AddStream(ZipStorer.Compression.Store, "check.xml", New MemoryStream(Text.Encoding.UTF32.GetBytes(provjera)), Now, "provjera")
+        zip.Close()
+
+        ' The message box carries the program's name as its title.
+        IzvrsiSPorukom("2*" & arhiva & "*" & Path.Combine(_Mapa, "x") & "*0*0*" & _Updater & "*" & podatci, "^BazaBackup$")
         Assert.Equal(prije, Sadrzaj(podatci))
-        Assert.Equal({"UPDATE*0*0"}, Updater())
+        Assert.Empty(Updater())
+    End Sub
+
+    ''' <summary>
+    ''' A single-file archive that is not GZip, and a whole-folder archive that is not there: the
+    ''' error box (title Greška) is shown and the updater does not run.
+    ''' </summary>
+    <Theory>
+    <InlineData("0*{0}ostecena.zip*{0}Baza.db*3*0*")>
+    <InlineData("2*{0}nema.7z*{0}x*0*0*")>
+    Public Sub NeraspakiranaArhiva_GreskaBezUpdatera(ByVal argumenti As String)
+        File.WriteAllBytes(Path.Combine(_Mapa, "ostecena.zip"), New Byte() {110, 105, 106, 101, 16, 0, 0, 0})
+        Dim podatci As String = NapraviPodatke(Path.Combine(_Mapa, "podatci"))
+        IzvrsiSPorukom(String.Format(argumenti, _Mapa & "/") & _Updater & "*" & podatci, "^Gre")
+        Assert.Empty(Updater())
     End Sub
 
     <Fact>
