@@ -437,6 +437,9 @@ Public Class OpcijeLokalno
     End Function
     Private Function UcitajXmlOpcije(ByVal xmlDok As Xml.XmlDocument) As Boolean
         Dim rezultat As Boolean
+        ' Setters such as OdrzavanjeCount's save; Ucitavam keeps them from saving a half-loaded state.
+        Dim staroUcitavam As Boolean = _Ucitavam
+        _Ucitavam = True
         Dim nodeGlavni As Xml.XmlNode
         If xmlDok.ChildNodes.Item(0).InnerText = "version=""1.0"" standalone=""yes""" Then
             nodeGlavni = xmlDok.ChildNodes.Item(1).ChildNodes(0)
@@ -492,6 +495,7 @@ Public Class OpcijeLokalno
 
             End Try
         Next
+        _Ucitavam = staroUcitavam
         Return rezultat
     End Function
     Public Function SpremiSettings(Optional ByVal _FileName As String = Nothing) As Boolean

@@ -635,7 +635,7 @@ Public Class OpcijeTvrtka
         End Get
         Set(ByVal Value As Boolean)
             _FiskalizacijaPocetakNumeracijaOdJedan = Value
-            NotifyPropertyChanged("PocetakNumeracijaOdJedan")
+            NotifyPropertyChanged("FiskalizacijaPocetakNumeracijaOdJedan")
         End Set
     End Property
     Private _FiskalizacijaNumeracijaMaloprodaja As Boolean
@@ -1101,7 +1101,7 @@ Public Class OpcijeTvrtka
             Else
                 _eRacuniEANUsluge = 0
             End If
-            NotifyPropertyChanged("eRacuniEANArtikli")
+            NotifyPropertyChanged("eRacuniEANUsluge")
         End Set
     End Property
 
@@ -1742,7 +1742,7 @@ Public Class OpcijeTvrtka
 
                 tran.Commit()
             Catch ex As Exception
-                tran.Rollback()
+                If tran IsNot Nothing Then tran.Rollback()
                 Return False
             Finally
                 conn.Close()

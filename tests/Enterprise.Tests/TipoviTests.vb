@@ -137,6 +137,10 @@ Public Class TipoviTests
         ' Another company has no row yet.
         lokalno.IDTvrtke = 5
         Assert.False(New OpcijeTvrtka().UcitajOpcije())
+
+        ' A database that cannot be opened gives False.
+        Dim bezBaze As New OpcijeLokalno(Path.Combine(_Podatci, "nema"), False, AppDomain.CurrentDomain.BaseDirectory)
+        Assert.False(New OpcijeTvrtka().SpremiSettings())
     End Sub
 
     <Fact>
