@@ -69,7 +69,7 @@ Public Class Form1
 
 
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End Using
 
@@ -96,7 +96,7 @@ Public Class Form1
 
 
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End Using
 
@@ -305,11 +305,11 @@ Public Class Form1
                     ' DataRow-Add dogadjaj se pokrece tek nakon pritiska na OK button
 
                     ' Ako vozilu nije dodijeljen partner, uzimamo trenutno oznacenog partnera
-                    If Not e.Row("Partner").Equals(DBNull.Value) AndAlso CInt(e.Row("Partner")) = -1 Then
+                    If Not e.Row("Partner").Equals(DBNull.Value) AndAlso CInt(e.Row("Partner")) = -1 AndAlso gridPartneri.SelectedRows.Count > 0 Then
                         ' This assignment raises RowChanged again, but the flag is True, so it
                         ' does not become an UPDATE. MultiSelect is off on gridPartneri, so
                         ' SelectedRows(0) is the one selected partner, and Cells(0) is its hidden
-                        ' ID column.
+                        ' ID column. With no partner selected the vehicle keeps -1.
                         e.Row("Partner") = gridPartneri.SelectedRows(0).Cells(0).Value
                     End If
 

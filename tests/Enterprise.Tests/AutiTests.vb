@@ -112,6 +112,26 @@ Public Class AutiTests
     End Sub
 
     <Fact>
+    Public Sub NovoVozilo_BezPartneraZadrzavaMinusJedan()
+        ' With no partners there is no selected one; the vehicle is saved with -1 and later
+        ' changes are saved too.
+        Sql(Path.Combine(_Mapa.Put, "Baza.db"), "DELETE FROM Partneri")
+        _Forma.Povezivanje()
+        Dijalog(Sub() Pozovi(_Forma, "LinkLabel3_LinkClicked", New LinkLabelLinkClickedEventArgs(Nothing)),
+                Sub(f)
+                    Dim unos As frmDodaj = DirectCast(f, frmDodaj)
+                    CekajPovezi(unos)
+                    unos.txNaziv.Text = "Punto"
+                    unos.txMarka.Text = "Fiat"
+                    unos.btnDodaj.PerformClick()
+                End Sub)
+
+        Assert.Equal({"Punto"}, Vozila())
+        Assert.Equal("Golf/VW/2,Clio/Renault/1,Passat/VW/2,Punto/Fiat/-1", UBazi())
+        Assert.False(_Forma.Popunjavam)
+    End Sub
+
+    <Fact>
     Public Sub UrediOznaceno_SpremaPromjene()
         OznaciVozilo("Passat")
         Dim procitano As String = Nothing
