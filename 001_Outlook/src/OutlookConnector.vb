@@ -52,7 +52,8 @@ Public Class OutlookConnector : Implements IDisposable
             Popuni()
 
         Catch ex As Exception
-
+            ' The calendar could not be opened, so the empty Planer is not a valid mirror.
+            imaOtlook = False
 
         End Try
 
@@ -171,7 +172,7 @@ Public Class OutlookConnector : Implements IDisposable
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Function
