@@ -888,10 +888,6 @@ Public Class FormaBackup
 			Throw New FileNotFoundException()
 		End If
 
-		If File.Exists(destinationFile) = True Then
-			File.Delete(destinationFile)
-		End If
-
 		Dim objFileStreamIn As FileStream = Nothing
 		Dim objUncompressedStream As GZipStream = Nothing
 		Dim objFileStreamOut As FileStream = Nothing
@@ -936,6 +932,10 @@ Public Class FormaBackup
 				iTotalNumberOfBytesRead += iNumberOfBytesJustRead
 			Loop
 
+			' The old file goes only once the whole archive is unpacked, so a damaged one leaves it.
+			If File.Exists(destinationFile) = True Then
+				File.Delete(destinationFile)
+			End If
 			objFileStreamOut = New FileStream(destinationFile, FileMode.Create)
 			objFileStreamOut.Write(objBuffer, 0, iTotalNumberOfBytesRead)
 			objFileStreamOut.Flush()

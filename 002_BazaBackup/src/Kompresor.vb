@@ -30,15 +30,24 @@ Namespace Global.LZMA
             End Using
         End Sub
 
+        ''' <summary>
+        ''' The whole file is unpacked in memory before outFile is opened, so a damaged archive
+        ''' leaves outFile as it was.
+        ''' </summary>
         Public Shared Sub DecompressFileLZMA(ByVal inFile As String, ByVal outFile As String)
+            Dim podatci As New MemoryStream
             Using ulaz As New FileStream(inFile, FileMode.Open, FileAccess.Read)
                 Dim citac As New BinaryReader(ulaz)
                 Dim svojstva As Byte() = citac.ReadBytes(5)
                 Dim duzina As Long = citac.ReadInt64()
 
-                Using lzma As New LzmaStream(svojstva, ulaz, ulaz.Length - ulaz.Position, duzina), izlaz As New FileStream(outFile, FileMode.Create)
-                    lzma.CopyTo(izlaz)
+                Using lzma As New LzmaStream(svojstva, ulaz, ulaz.Length - ulaz.Position, duzina)
+                    lzma.CopyTo(podatci)
                 End Using
+            End Using
+
+            Using izlaz As New FileStream(outFile, FileMode.Create)
+                podatci.WriteTo(izlaz)
             End Using
         End Sub
 

@@ -136,17 +136,26 @@ Public Class BazaBackupTests
     End Sub
 
     ''' <summary>
-    ''' A single-file archive that is not GZip, and a whole-folder archive that is not there: the
-    ''' error box (title Greška) is shown and the updater does not run.
+    ''' A single-file archive that is not GZip, one LZMA archive cut short, and a whole-folder
+    ''' archive that is not there: the error box (title Greška) is shown, the updater does not run
+    ''' and the old file stays.
     ''' </summary>
     <Theory>
     <InlineData("0*{0}ostecena.zip*{0}Baza.db*3*0*")>
+    <InlineData("0*{0}ostecena.7z*{0}Baza.db*3*0*")>
     <InlineData("2*{0}nema.7z*{0}x*0*0*")>
     Public Sub NeraspakiranaArhiva_GreskaBezUpdatera(ByVal argumenti As String)
         File.WriteAllBytes(Path.Combine(_Mapa, "ostecena.zip"), New Byte() {110, 105, 106, 101, 16, 0, 0, 0})
-        Dim podatci As String = NapraviPodatke(Path.Combine(_Mapa, "podatci"))
-        IzvrsiSPorukom(String.Format(argumenti, _Mapa & "/") & _Updater & "*" & podatci, "^Gre")
+        Dim baza As String = Path.Combine(_Mapa, "Baza.db")
+        Dim podatci As Byte() = New Byte(99999) {}
+        Call New Random(1).NextBytes(podatci)
+        File.WriteAllBytes(baza, podatci)
+        LZMA.Kompresor.CompressFileLZMA(baza, Path.Combine(_Mapa, "cijela.7z"))
+        File.WriteAllBytes(Path.Combine(_Mapa, "ostecena.7z"), File.ReadAllBytes(Path.Combine(_Mapa, "cijela.7z")).Take(50000).ToArray())
+
+        IzvrsiSPorukom(String.Format(argumenti, _Mapa & "/") & _Updater & "*" & NapraviPodatke(Path.Combine(_Mapa, "podatci")), "^Gre")
         Assert.Empty(Updater())
+        Assert.Equal(podatci, File.ReadAllBytes(baza))
     End Sub
 
     <Fact>
