@@ -418,7 +418,7 @@ Public Class FormaBackup
 						File.Copy(Fil, _PodatciDirektorij & "/" & filVrati.Name)
 					Catch ex As Exception
 						If ex.Message.Contains(".db") Then
-							RestoreFileGreska(Fil, _PodatciDirektorij & "/" & filVrati.Name)
+							If Not RestoreFileGreska(Fil, _PodatciDirektorij & "/" & filVrati.Name) Then Throw
 						Else
 							Throw
 						End If
@@ -512,7 +512,7 @@ Public Class FormaBackup
 				File.Copy(Fil, strdirOut & "/" & filKopiraj.Name)
 			Catch ex As Exception
 				If ex.Message.Contains(".db") Then
-					RestoreFileGreska(Fil, strdirOut & "/" & filKopiraj.Name)
+					If Not RestoreFileGreska(Fil, strdirOut & "/" & filKopiraj.Name) Then Throw
 				Else
 					Throw
 				End If
@@ -641,7 +641,7 @@ Public Class FormaBackup
 					Kompresor.DecompressFileLZMA(strFileIN, tempBaza)
 				End If
 
-				RestoreFileGreska(tempBaza, strFileOUT)
+				If Not RestoreFileGreska(tempBaza, strFileOUT) Then Exit Sub
 
 			End If
 

@@ -169,20 +169,44 @@ Public Class BazaBackupTests
         Dim arhiva As String = Path.Combine(_Mapa, "Baza.7z")
         Izvrsi("1*" & izvor & "*" & arhiva & "*2*0*" & _Updater)
 
-        ' On Windows the main program's open handle keeps Baza.db from being overwritten. Mono
-        ' checks sharing only within one process, so the test runs BazaBackup.exe in its own
-        ' process, with the same argument, while it holds the file open.
-        Using drzi As New FileStream(baza, FileMode.Open, FileAccess.Read, FileShare.Read)
-            Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BazaBackup.exe")
-            Dim postavke As New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, .ConfigurationFile = exe & ".config"}
-            AppDomain.CreateDomain("BazaBackup", Nothing, postavke).ExecuteAssembly(exe, {"0*" & arhiva & "*" & baza & "*2*0*" & _Updater})
-        End Using
+        IzvrsiDokJeBazaOtvorena(baza, "0*" & arhiva & "*" & baza & "*2*0*" & _Updater)
 
         Assert.Equal("novi", Vrijednost(baza, "SELECT group_concat(Naziv) FROM Popis"))
         Assert.Equal("Artikli,Biljezi,Log,Popis", Vrijednost(baza, "SELECT group_concat(name) FROM (SELECT name FROM sqlite_master ORDER BY name)"))
         Sql(baza, "INSERT INTO Artikli VALUES('treci')")
         Assert.Equal("treci", Vrijednost(baza, "SELECT Opis FROM Log"))
         Assert.Equal({"UPDATE*0*2"}, Updater())
+    End Sub
+
+    ''' <summary>
+    ''' On Windows the main program's open handle keeps Baza.db from being overwritten. Mono checks
+    ''' sharing only within one process, so the test runs BazaBackup.exe in its own process, with
+    ''' the same argument, while it holds the file open.
+    ''' </summary>
+    Private Sub IzvrsiDokJeBazaOtvorena(ByVal baza As String, ByVal argumenti As String)
+        Using drzi As New FileStream(baza, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BazaBackup.exe")
+            Dim postavke As New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, .ConfigurationFile = exe & ".config"}
+            AppDomain.CreateDomain("BazaBackup", Nothing, postavke).ExecuteAssembly(exe, {argumenti})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BazaUUporabi_ArhivaBezBazeNijeUspjeh()
+        ' The archive holds a file that is not a database, so the rebuild fails and says so, and
+        ' the updater does not run. (Mono empties a file that it refuses to open for sharing, so
+        ' the old database itself is not compared.)
+        Dim baza As String = Path.Combine(_Mapa, "Baza.db")
+        Dim izvor As String = Path.Combine(_Mapa, "izvor.db")
+        File.WriteAllText(izvor, "ovo nije baza")
+        Sql(baza, "CREATE TABLE Artikli(Naziv TEXT); INSERT INTO Artikli VALUES('stari');")
+        Dim arhiva As String = Path.Combine(_Mapa, "Baza.7z")
+        Izvrsi("1*" & izvor & "*" & arhiva & "*2*0*" & _Updater)
+
+        Dim trazi As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name ^BazaBackup$ key Return") With {.UseShellExecute = False})
+        IzvrsiDokJeBazaOtvorena(baza, "0*" & arhiva & "*" & baza & "*2*0*" & _Updater)
+        Assert.True(trazi.WaitForExit(30000), "no message box")
+        Assert.Empty(Updater())
     End Sub
 
     <Fact>
