@@ -684,7 +684,8 @@ Public Class FormaBackup
 	''' Rebuilds the database at m_str_file_aut in place from the file at strFilePath, for when the
 	''' target file cannot simply be overwritten. The source is attached as BB and all drops and
 	''' copies share one transaction, so a failure rolls back, leaves the target as it was, shows
-	''' the message and returns False.
+	''' the message and returns False. A VACUUM that fails after the commit also shows the message
+	''' and returns False.
 	''' </summary>
 	Private Function RestoreFileGreska(ByVal strFilePath As String, ByVal m_str_file_aut As String) As Boolean
 

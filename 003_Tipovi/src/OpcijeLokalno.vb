@@ -437,7 +437,8 @@ Public Class OpcijeLokalno
     End Function
     Private Function UcitajXmlOpcije(ByVal xmlDok As Xml.XmlDocument) As Boolean
         Dim rezultat As Boolean
-        ' Setters such as OdrzavanjeCount's save; Ucitavam keeps them from saving a half-loaded state.
+        ' Setters such as OdrzavanjeCount's save; Ucitavam keeps them from saving a half-loaded
+        ' state.
         Dim staroUcitavam As Boolean = _Ucitavam
         _Ucitavam = True
         Dim nodeGlavni As Xml.XmlNode
