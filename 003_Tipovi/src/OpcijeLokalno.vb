@@ -897,11 +897,9 @@ Public Class OpcijeLokalno
         _LocalDataFolder = inLocalDataFolder
         _LocalConnectionString = "Data Source=" & _LocalDataFolder & "\Jezici.sqlite;Version=3;New=False;Compress=True;"
         _LocalConnectionString = _LocalConnectionString.Replace("\", "/")
-        Ucitavam = True
         UcitajOpcije()
         IDTvrtke = 0
         GenerirajConnectionString()
-        Ucitavam = False
     End Sub
     Public Sub NotifyPropertyChanged(ByVal info As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(info))
