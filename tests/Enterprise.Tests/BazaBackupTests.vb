@@ -104,14 +104,12 @@ Public Class BazaBackupTests
     End Sub
 
     ''' <summary>
-    ''' Runs BazaBackup and closes the message box whose title matches naslov with Return.
+    ''' Runs radnja and closes the message box whose title matches naslov with Return.
     ''' </summary>
-    Private Sub IzvrsiSPorukom(ByVal argumenti As String, ByVal naslov As String)
-        Using p As Process = Pokreni(argumenti)
-            Dim trazi As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name " & naslov & " key Return") With {.UseShellExecute = False})
-            Assert.True(trazi.WaitForExit(30000), "no message box")
-            Assert.True(p.WaitForExit(60000))
-        End Using
+    Private Sub UzPoruku(ByVal naslov As String, ByVal radnja As Action)
+        Dim trazi As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name " & naslov & " key Return") With {.UseShellExecute = False})
+        radnja()
+        Assert.True(trazi.WaitForExit(30000), "no message box")
     End Sub
 
     ''' <summary>
@@ -130,7 +128,7 @@ Public Class BazaBackupTests
         zip.Close()
 
         ' The message box carries the program's name as its title.
-        IzvrsiSPorukom("2*" & arhiva & "*" & Path.Combine(_Mapa, "x") & "*0*0*" & _Updater & "*" & podatci, "^BazaBackup$")
+        UzPoruku("^BazaBackup$", Sub() Izvrsi("2*" & arhiva & "*" & Path.Combine(_Mapa, "x") & "*0*0*" & _Updater & "*" & podatci))
         Assert.Equal(prije, Sadrzaj(podatci))
         Assert.Empty(Updater())
     End Sub
@@ -153,7 +151,7 @@ Public Class BazaBackupTests
         LZMA.Kompresor.CompressFileLZMA(baza, Path.Combine(_Mapa, "cijela.7z"))
         File.WriteAllBytes(Path.Combine(_Mapa, "ostecena.7z"), File.ReadAllBytes(Path.Combine(_Mapa, "cijela.7z")).Take(50000).ToArray())
 
-        IzvrsiSPorukom(String.Format(argumenti, _Mapa & "/") & _Updater & "*" & NapraviPodatke(Path.Combine(_Mapa, "podatci")), "^Gre")
+        UzPoruku("^Gre", Sub() Izvrsi(String.Format(argumenti, _Mapa & "/") & _Updater & "*" & NapraviPodatke(Path.Combine(_Mapa, "podatci"))))
         Assert.Empty(Updater())
         Assert.Equal(podatci, File.ReadAllBytes(baza))
     End Sub
@@ -203,9 +201,7 @@ Public Class BazaBackupTests
         Dim arhiva As String = Path.Combine(_Mapa, "Baza.7z")
         Izvrsi("1*" & izvor & "*" & arhiva & "*2*0*" & _Updater)
 
-        Dim trazi As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name ^BazaBackup$ key Return") With {.UseShellExecute = False})
-        IzvrsiDokJeBazaOtvorena(baza, "0*" & arhiva & "*" & baza & "*2*0*" & _Updater)
-        Assert.True(trazi.WaitForExit(30000), "no message box")
+        UzPoruku("^BazaBackup$", Sub() IzvrsiDokJeBazaOtvorena(baza, "0*" & arhiva & "*" & baza & "*2*0*" & _Updater))
         Assert.Empty(Updater())
     End Sub
 
