@@ -19,7 +19,7 @@ Public Class FormaBackup
 	Private strFileOUT As String
 	Private UACEnabled As Boolean
 	Private strUpdateBazePath As String
-	Private daljeBackround as Boolean
+	Private daljeBackground as Boolean
 
 #End Region
 
@@ -208,7 +208,7 @@ Public Class FormaBackup
 			If Directory.Exists(_SeljenjeDirektorij & "\BACKUP_SVE") Then Directory.Delete(_SeljenjeDirektorij & "\BACKUP_SVE", True)
 			Directory.CreateDirectory(_SeljenjeDirektorij & "\BACKUP_SVE")
 
-			Dim Storer As New ZipStorer
+			Dim Storer As ZipStorer
 
 			If _JE_ZIP Then
 				Storer = ZipStorer.Create(strFileOUT, "dir")
@@ -218,7 +218,6 @@ Public Class FormaBackup
 			Storer.EncodeUTF8 = True
 
 			Dim arrDIRSearch() As String = Directory.GetDirectories(_PodatciDirektorij)
-			Dim IDFirmeArici As New ArrayList
 			Dim diVrati As DirectoryInfo
 			If arrDIRSearch.Length > 0 Then
 				For d = 0 To arrDIRSearch.Length - 1
@@ -294,10 +293,10 @@ Public Class FormaBackup
 				Kompresor.CompressFileLZMA(_SeljenjeDirektorij & "\BACKUP_SVE\DrabeRauriranje.zip", strFileOUT)
 			End If
 			
-			daljeBackround = True
+			daljeBackground = True
 		Catch ex As Exception
 			MessageBox.Show(ex.Message, "Greška", MessageBoxButtons.OK, MessageBoxIcon.Error)
-			daljeBackround = False
+			daljeBackground = False
 		End Try
 	End Sub
 
@@ -326,9 +325,7 @@ Public Class FormaBackup
 				Exit Sub
 			End Try
 
-			Dim strUVRATJepa_ID As String = String.Empty
 			Dim strProvjeraArhiv() As String
-			Dim strProvjeraID As String = String.Empty
 
 			Dim IsValid As Boolean = True
 			Dim IDEvi As String = "0"
@@ -462,9 +459,9 @@ Public Class FormaBackup
 				End Try
 			Next
 
-			daljeBackround = True
+			daljeBackground = True
 		Catch ex As Exception
-			daljeBackround = False
+			daljeBackground = False
 			MessageBox.Show(ex.Message, "Greška", MessageBoxButtons.OK, MessageBoxIcon.Error)
 		End Try
 
@@ -581,17 +578,17 @@ Public Class FormaBackup
 				Kompresor.CompressFileLZMA(strFileIN, strFileOUT)
 			End If
 
-			daljeBackround = True
+			daljeBackground = True
 		Catch ex As Exception
 			MessageBox.Show(ex.Message, "Greška", MessageBoxButtons.OK, MessageBoxIcon.Error)
-			daljeBackround = False
+			daljeBackground = False
 		End Try
 	End Sub
 
-	Private Sub BackgroundWorker3_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerBackup.RunWorkerCompleted, BackgroundWorkerSeljenjeBackup.RunWorkerCompleted
+	Private Sub BackgroundWorkerBackup_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerBackup.RunWorkerCompleted, BackgroundWorkerSeljenjeBackup.RunWorkerCompleted
 		' On success the image changes and Timer1 closes the window after 5 s unless the link
 		' closes it first; on failure only the timer runs.
-		If daljeBackround Then
+		If daljeBackground Then
 			Try
 				lbOpis.Text = "Spremanje podataka je uspješno završeno"
 				PromijeniSliku()
@@ -673,9 +670,9 @@ Public Class FormaBackup
 
 			End Try
 
-			daljeBackround = True
+			daljeBackground = True
 		Catch ex As Exception
-			daljeBackround = False
+			daljeBackground = False
 			MessageBox.Show(ex.Message, "Greška", MessageBoxButtons.OK, MessageBoxIcon.Error)
 		End Try
 	End Sub
@@ -772,13 +769,13 @@ Public Class FormaBackup
 				' Triggers are created only after all rows are copied, so they do not fire during
 				' the copy; views come last.
 				pomCommand.CommandText = "SELECT name, sql, type FROM BB.SQLITE_MASTER where type='trigger'"
-				Dim aaa = pomCommand.ExecuteReader()
+				Dim RDRTrigger = pomCommand.ExecuteReader()
 				PomTable.Rows.Clear()
-				While aaa.Read()
-					PomTable.Rows.Add(aaa.Item(0), aaa.Item(1), aaa.Item(2))
+				While RDRTrigger.Read()
+					PomTable.Rows.Add(RDRTrigger.Item(0), RDRTrigger.Item(1), RDRTrigger.Item(2))
 				End While
-				aaa.Close()
-				aaa = Nothing
+				RDRTrigger.Close()
+				RDRTrigger = Nothing
 
 				For i As Integer = 0 To PomTable.Rows.Count - 1
 					pomCommand.CommandText = PomTable.Rows(i).Item("sql").ToString()
@@ -788,12 +785,12 @@ Public Class FormaBackup
 				pomCommand.CommandText = "SELECT name, sql, type FROM BB.SQLITE_MASTER where type='view'"
 
 				PomTable.Rows.Clear()
-				Dim bbb = pomCommand.ExecuteReader()
-				While bbb.Read()
-					PomTable.Rows.Add(bbb.Item(0), bbb.Item(1), bbb.Item(2))
+				Dim RDRView = pomCommand.ExecuteReader()
+				While RDRView.Read()
+					PomTable.Rows.Add(RDRView.Item(0), RDRView.Item(1), RDRView.Item(2))
 				End While
-				bbb.Close()
-				bbb = Nothing
+				RDRView.Close()
+				RDRView = Nothing
 
 				For i As Integer = 0 To PomTable.Rows.Count - 1
 					pomCommand.CommandText = PomTable.Rows(i).Item("sql").ToString()
@@ -821,9 +818,9 @@ Public Class FormaBackup
 		End Using
 	End Function
 
-	Private Sub BackgroundWorker2_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerRestore.RunWorkerCompleted, BackgroundWorkerSeljenjeRestore.RunWorkerCompleted
+	Private Sub BackgroundWorkerRestore_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerRestore.RunWorkerCompleted, BackgroundWorkerSeljenjeRestore.RunWorkerCompleted
 		Try
-			If daljeBackround Then
+			If daljeBackground Then
 				lbOpis.Text = "Uvoz podataka je uspješno završen"
 				PromijeniSliku()
 				Application.DoEvents()
