@@ -9,11 +9,11 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public Class OutlookConnector : Implements IDisposable
 
-    Private _Kotakti As DataTable
+    Private _Kontakti As DataTable
     Private _Planer As DataTable
 
-    Private Autlook As Microsoft.Office.Interop.Outlook.Application
-    Private imaOtlook As Boolean
+    Private _Outlook As Microsoft.Office.Interop.Outlook.Application
+    Private imaOutlook As Boolean
     Private Function InicijalizirajTablice() As Byte
 
         _Planer = New DataTable("Planer")
@@ -33,7 +33,7 @@ Public Class OutlookConnector : Implements IDisposable
 
         End With
 
-        _Kotakti = New DataTable("Kontakti")
+        _Kontakti = New DataTable("Kontakti")
 
     End Function
 
@@ -45,15 +45,15 @@ Public Class OutlookConnector : Implements IDisposable
             ' when starting Outlook throws.
             InicijalizirajTablice()
 
-            Autlook = New Microsoft.Office.Interop.Outlook.Application()
+            _Outlook = New Microsoft.Office.Interop.Outlook.Application()
             ' Set only after the Application object is created, so Alive stays False when Outlook
             ' cannot be started.
-            imaOtlook = True
+            imaOutlook = True
             Popuni()
 
         Catch ex As Exception
             ' The calendar could not be opened, so the empty Planer is not a valid mirror.
-            imaOtlook = False
+            imaOutlook = False
 
         End Try
 
@@ -70,7 +70,7 @@ Public Class OutlookConnector : Implements IDisposable
         Try
 
 
-            kalendar = Autlook.GetNamespace("MAPI").GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderCalendar)
+            kalendar = _Outlook.GetNamespace("MAPI").GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderCalendar)
 
 
             If Not kalendar Is Nothing Then
@@ -126,7 +126,7 @@ Public Class OutlookConnector : Implements IDisposable
     End Function
     Private Function Popuni() As Byte
 
-        Dim kalendar As Microsoft.Office.Interop.Outlook.MAPIFolder = Autlook.GetNamespace("MAPI").GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderCalendar)
+        Dim kalendar As Microsoft.Office.Interop.Outlook.MAPIFolder = _Outlook.GetNamespace("MAPI").GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderCalendar)
         Dim schedule As Microsoft.Office.Interop.Outlook.AppointmentItem
         Dim l As Integer
         Dim r As DataRow = Nothing
@@ -179,7 +179,7 @@ Public Class OutlookConnector : Implements IDisposable
     Public Property Alive() As Boolean
 
         Get
-            Return imaOtlook
+            Return imaOutlook
         End Get
         Set(value As Boolean)
 
@@ -189,7 +189,7 @@ Public Class OutlookConnector : Implements IDisposable
     Public Property Kontakti() As DataTable
 
         Get
-            Return _Kotakti
+            Return _Kontakti
         End Get
         Set(value As DataTable)
 
@@ -213,12 +213,12 @@ Public Class OutlookConnector : Implements IDisposable
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
 
-            If Not Autlook Is Nothing Then
+            If Not _Outlook Is Nothing Then
 
                 Try
 
-                    Autlook.Quit()
-                    Autlook = Nothing
+                    _Outlook.Quit()
+                    _Outlook = Nothing
 
                 Catch ex As Exception
 
@@ -227,7 +227,7 @@ Public Class OutlookConnector : Implements IDisposable
             End If
 
             _Planer.Dispose()
-            _Kotakti.Dispose()
+            _Kontakti.Dispose()
 
         End If
         ' Set in all cases, so a second Dispose call skips Quit and the table disposal.

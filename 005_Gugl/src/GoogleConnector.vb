@@ -4,7 +4,7 @@ Imports Google.GData.Extensions
 
 Public Class GoogleConnector
     Implements IDisposable
-    Private _Kotakti As DataTable
+    Private _Kontakti As DataTable
     Private _Planer As DataTable
     Private imaGoogle As Boolean
     Private _JePlaner As Boolean
@@ -44,7 +44,7 @@ Public Class GoogleConnector
             .Add("Tekst", GetType(String))
         End With
 
-        _Kotakti = New DataTable("Kontakti")
+        _Kontakti = New DataTable("Kontakti")
 
 
     End Function
@@ -95,17 +95,17 @@ Public Class GoogleConnector
             If Not calendarFeed Is Nothing Then
                 If calendarFeed.Entries.Count > 0 Then
                     Dim rwNovi As DataRow = Nothing
-                    For Each entru As EventEntry In calendarFeed.Entries()
-                        If entru.Times.Count > 0 Then
-                            For Each tajm As [When] In entru.Times()
+                    For Each entry As EventEntry In calendarFeed.Entries()
+                        If entry.Times.Count > 0 Then
+                            For Each vrijeme As [When] In entry.Times()
                                 rwNovi = _Planer.NewRow
-                                rwNovi.Item("ID") = entru.EventId
-                                rwNovi.Item("DatumOd") = tajm.StartTime
-                                rwNovi.Item("DatumDo") = tajm.EndTime
-                                rwNovi.Item("Tekst") = entru.Title.Text
+                                rwNovi.Item("ID") = entry.EventId
+                                rwNovi.Item("DatumOd") = vrijeme.StartTime
+                                rwNovi.Item("DatumDo") = vrijeme.EndTime
+                                rwNovi.Item("Tekst") = entry.Title.Text
                                 ' Events whose status is the cancelled URI are skipped, so
                                 ' cancelled events never reach the table.
-                                If entru.Status.Value <> "http://schemas.google.com/g/2005#event.canceled" Then
+                                If entry.Status.Value <> "http://schemas.google.com/g/2005#event.canceled" Then
                                     ' Rows without a title are dropped rather than added with an
                                     ' empty text.
                                     If Not rwNovi.Item("Tekst").Equals(DBNull.Value) Then
@@ -137,7 +137,7 @@ Public Class GoogleConnector
     End Property
     Public Property Kontakti() As DataTable
         Get
-            Return _Kotakti
+            Return _Kontakti
         End Get
         Set(value As DataTable)
 
@@ -158,7 +158,7 @@ Public Class GoogleConnector
             ' Both tables are disposed here, including the ones handed out through Planer and
             ' Kontakti.
             _Planer.Dispose()
-            _Kotakti.Dispose()
+            _Kontakti.Dispose()
         End If
         Me.disposedValue = True
     End Sub
