@@ -468,12 +468,12 @@ Public Class OpcijeLokalno
                         Case "System.Decimal"
                             propinfo.SetValue(Me, Decimal.FromOACurrency(CLng(xmlProp.Value)), Nothing)
                         Case "System.Drawing.Color"
-                            Dim Zarez() As String = xmlProp.Value.Split(";".ToCharArray)
-                            If Zarez.Length <> 4 Then Exit Select
-                            Dim alfa As Integer = CInt(Zarez(0))
-                            Dim crvena As Integer = CInt(Zarez(1))
-                            Dim zelena As Integer = CInt(Zarez(2))
-                            Dim plava As Integer = CInt(Zarez(3))
+                            Dim dijelovi() As String = xmlProp.Value.Split(";".ToCharArray)
+                            If dijelovi.Length <> 4 Then Exit Select
+                            Dim alfa As Integer = CInt(dijelovi(0))
+                            Dim crvena As Integer = CInt(dijelovi(1))
+                            Dim zelena As Integer = CInt(dijelovi(2))
+                            Dim plava As Integer = CInt(dijelovi(3))
                             propinfo.SetValue(Me, Color.FromArgb(alfa, crvena, zelena, plava), Nothing)
                         Case "System.Drawing.Font"
                             Dim vFont As Font

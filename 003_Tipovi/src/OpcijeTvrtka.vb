@@ -1609,21 +1609,21 @@ Public Class OpcijeTvrtka
         ' GetProperties returns properties in no guaranteed order. This does not matter, because
         ' loading matches attributes by name.
         Dim properties = Me.GetType.GetProperties
-        Dim newone As New System.Xml.XmlDocument
-        newone.LoadXml("<root></root>")
+        Dim xmlDok As New System.Xml.XmlDocument
+        xmlDok.LoadXml("<root></root>")
 
-        Dim root = newone.DocumentElement
+        Dim root = xmlDok.DocumentElement
 
         ' The resulting layout is <root><Opcije .../></root>, with one attribute per saved
         ' property. The loaders read the first child of the root.
-        Dim opcije As Xml.XmlElement = newone.CreateElement("Opcije")
+        Dim opcije As Xml.XmlElement = xmlDok.CreateElement("Opcije")
         root.AppendChild(opcije)
 
         Dim element As Xml.XmlAttribute
         Dim boja As Color
 
 
-        With newone
+        With xmlDok
             For Each x In properties
                 ' Only writable properties with no attributes at all are saved. The
                 ' CategoryAttribute marker keeps Ucitavam, NazivTvrtke, the ...Bool wrappers and
@@ -1687,13 +1687,13 @@ Public Class OpcijeTvrtka
             ' In VB, comparing a string with = Nothing is also True for "", so an empty file name
             ' saves to the database as well.
             If _FileName = Nothing Then
-                Dim vrati As Boolean = SpremiSettingsBaza(newone.OuterXml)
+                Dim vrati As Boolean = SpremiSettingsBaza(xmlDok.OuterXml)
                 ' StringOpcije follows the database copy. Saving to a file leaves it unchanged.
-                _StringOpcije = newone.OuterXml
+                _StringOpcije = xmlDok.OuterXml
                 Return vrati
             Else
                 Try
-                    newone.Save(_FileName)
+                    xmlDok.Save(_FileName)
                     Return True
                 Catch ex As Exception
                     Return False
@@ -1804,9 +1804,7 @@ Public Class OpcijeTvrtka
                                 Dim boja_g = CInt(niz(2))
                                 Dim boja_b = CInt(niz(3))
 
-                                Dim setColor As Color
-                                setColor = Color.FromArgb(boja_a, boja_r, boja_g, boja_b)
-                                propert.SetValue(Me, setColor, Nothing)
+                                propert.SetValue(Me, Color.FromArgb(boja_a, boja_r, boja_g, boja_b), Nothing)
                             End If
                         Case "System.Drawing.Font"
                             ' When FontUcitajFont gives back Nothing, the font property is left
