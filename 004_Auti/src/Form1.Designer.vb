@@ -33,7 +33,7 @@ Partial Class Form1
         Me.IDDataGridViewTextBoxColumn1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.NazivDataGridViewTextBoxColumn1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.BindPartneri = New System.Windows.Forms.BindingSource(Me.components)
-        Me.TablaPArtneri = New System.Data.DataTable()
+        Me.TablaPartneri = New System.Data.DataTable()
         Me.DataColumn10 = New System.Data.DataColumn()
         Me.DataColumn11 = New System.Data.DataColumn()
         Me.gridVozila = New System.Windows.Forms.DataGridView()
@@ -65,7 +65,7 @@ Partial Class Form1
         Me.Napomena2DataGridViewTextBoxColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
         CType(Me.gridPartneri, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.BindPartneri, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.TablaPArtneri, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.TablaPartneri, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.gridVozila, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.BindAuti, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.TablaAuti, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -108,11 +108,11 @@ Partial Class Form1
         'BindPartneri
         '
         Me.BindPartneri.AllowNew = False
-        Me.BindPartneri.DataSource = Me.TablaPArtneri
+        Me.BindPartneri.DataSource = Me.TablaPartneri
         '
-        'TablaPArtneri
+        'TablaPartneri
         '
-        Me.TablaPArtneri.Columns.AddRange(New System.Data.DataColumn() {Me.DataColumn10, Me.DataColumn11})
+        Me.TablaPartneri.Columns.AddRange(New System.Data.DataColumn() {Me.DataColumn10, Me.DataColumn11})
         '
         'DataColumn10
         '
@@ -350,7 +350,7 @@ Partial Class Form1
         Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
         CType(Me.gridPartneri, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.BindPartneri, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.TablaPArtneri, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.TablaPartneri, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.gridVozila, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.BindAuti, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.TablaAuti, System.ComponentModel.ISupportInitialize).EndInit()
@@ -359,7 +359,7 @@ Partial Class Form1
 
     End Sub
 
-    Friend WithEvents TablaPArtneri As System.Data.DataTable
+    Friend WithEvents TablaPartneri As System.Data.DataTable
     Friend WithEvents TablaAuti As System.Data.DataTable
     Friend WithEvents gridPartneri As System.Windows.Forms.DataGridView
     Friend WithEvents gridVozila As System.Windows.Forms.DataGridView

@@ -8,7 +8,7 @@ Public Class Form1
     ''' <summary>
     ''' This is the delegate type for the BeginInvoke call in Form1_Shown.
     ''' </summary>
-    Public Delegate Sub P()
+    Public Delegate Sub PovezivanjeDelegate()
 
     ''' <summary>
     ''' Daje vrijednost koja govori da li se trenutno radi ili ne radi na popunjavanju objekata
@@ -75,7 +75,7 @@ Public Class Form1
 
 
         ' Popunjvanje tablice Partneri, zbog filtriranja tablice Auti
-        TablaPArtneri.Rows.Clear()
+        TablaPartneri.Rows.Clear()
 
         ' Prvo učitavam tablicu s partnerima
         Using cn As New SQLiteConnection("Data Source=" & String.Concat(m_PutDoBaze & "\Baza.db;Version=3;New=False;Compress=True;").Replace("\", "/"))
@@ -85,11 +85,11 @@ Public Class Form1
                 ' current after loading.
                 Dim dr As SQLiteDataReader = New SQLiteCommand("SELECT ID, Naziv FROM Partneri ORDER BY Naziv", cn).ExecuteReader(CommandBehavior.CloseConnection)
                 While dr.Read
-                    Redak = TablaPArtneri.NewRow
+                    Redak = TablaPartneri.NewRow
                     For i = 0 To dr.FieldCount - 1
                         Redak(dr.GetName(i)) = dr(i)
                     Next
-                    TablaPArtneri.Rows.Add(Redak)
+                    TablaPartneri.Rows.Add(Redak)
                 End While
                 dr.Close()
                 dr = Nothing
@@ -132,7 +132,7 @@ Public Class Form1
 
         ' BeginInvoke queues Povezivanje to run after Shown returns, so the form is already drawn
         ' while the data loads.
-        Me.BeginInvoke(New P(AddressOf Povezivanje))
+        Me.BeginInvoke(New PovezivanjeDelegate(AddressOf Povezivanje))
 
     End Sub
 

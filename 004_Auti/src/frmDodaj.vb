@@ -41,10 +41,10 @@ Public Class frmDodaj
         Application.DoEvents()
         ' Deferred through BeginInvoke so the dialog is painted before the table is scanned;
         ' DoEvents first handles messages already queued.
-        Me.BeginInvoke(New p(AddressOf Povezi))
+        Me.BeginInvoke(New PoveziDelegate(AddressOf Povezi))
     End Sub
 
-    Delegate Sub p()
+    Delegate Sub PoveziDelegate()
 
     Private Sub Povezi()
         AutoNaziv = New System.Windows.Forms.AutoCompleteStringCollection
